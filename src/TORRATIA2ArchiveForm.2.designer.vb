@@ -1,0 +1,63 @@
+Partial Class TORRATIA2ArchiveForm
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents BackgroundWorker As System.ComponentModel.BackgroundWorker
+    Friend WithEvents SerialPort As System.IO.Ports.SerialPort
+    Friend WithEvents DataGridView As System.Windows.Forms.DataGridView
+    Friend WithEvents SaveFileDialog As System.Windows.Forms.SaveFileDialog
+    Friend WithEvents TSAddressLabel As System.Windows.Forms.ToolStripLabel
+    Friend WithEvents TSAddressComboBox As System.Windows.Forms.ToolStripComboBox
+    Friend WithEvents ToolStripSeparator5 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents TSPortLabel As System.Windows.Forms.ToolStripLabel
+    Friend WithEvents TSPortComboBox As System.Windows.Forms.ToolStripComboBox
+    Friend WithEvents TSSpeedLabel As System.Windows.Forms.ToolStripLabel
+    Friend WithEvents TSSpeedComboBox As System.Windows.Forms.ToolStripComboBox
+    Friend WithEvents ProtocolLabel As System.Windows.Forms.ToolStripLabel
+    Friend WithEvents TSProtocolComboBox As System.Windows.Forms.ToolStripComboBox
+    Friend WithEvents ConnectionToolStrip As System.Windows.Forms.ToolStrip
+
+    Friend WithEvents ArcToolStrip As System.Windows.Forms.ToolStrip
+    Friend WithEvents TSModeLabel As System.Windows.Forms.ToolStripLabel
+    Friend WithEvents TSModeComboBox As System.Windows.Forms.ToolStripComboBox
+    Friend WithEvents ToolStripSeparator2 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents TSStartLabel As System.Windows.Forms.ToolStripLabel
+    Friend WithEvents TSStartTextBox As System.Windows.Forms.ToolStripTextBox
+    Friend WithEvents TSStopLabel As System.Windows.Forms.ToolStripLabel
+    Friend WithEvents TSStopTextBox As System.Windows.Forms.ToolStripTextBox
+    Friend WithEvents TSStepLabel As System.Windows.Forms.ToolStripLabel
+    Friend WithEvents TSStepComboBox As System.Windows.Forms.ToolStripComboBox
+    Friend WithEvents TSTimeStepComboBox As System.Windows.Forms.ToolStripComboBox
+    Friend WithEvents ToolStripCurrentValues As System.Windows.Forms.ToolStrip
+    Friend WithEvents ToolStripSeparator6 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents TSButtonCurrentValues As System.Windows.Forms.ToolStripButton
+    Friend WithEvents TSLSN As System.Windows.Forms.ToolStripLabel
+    Friend WithEvents TSLSNV As System.Windows.Forms.ToolStripLabel
+    Friend WithEvents ToolStripSeparator8 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents TSLVf As System.Windows.Forms.ToolStripLabel
+    Friend WithEvents TSLVfV As System.Windows.Forms.ToolStripLabel
+    Friend WithEvents ToolStripSeparator7 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents TSLVr As System.Windows.Forms.ToolStripLabel
+    Friend WithEvents TSLVrV As System.Windows.Forms.ToolStripLabel
+    Friend WithEvents ToolStripSeparator9 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents TSLQ As System.Windows.Forms.ToolStripLabel
+    Friend WithEvents TSLQV As System.Windows.Forms.ToolStripLabel
+    Friend WithEvents ToolStripSeparator10 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents TSLTn As System.Windows.Forms.ToolStripLabel
+    Friend WithEvents TSLTnV As System.Windows.Forms.ToolStripLabel
+    Friend WithEvents ToolStripSeparator11 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents TSLDu As System.Windows.Forms.ToolStripLabel
+    Friend WithEvents TSLDuV As System.Windows.Forms.ToolStripLabel
+    Friend WithEvents ToolStripSeparator12 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents TSLTp As System.Windows.Forms.ToolStripLabel
+    Friend WithEvents TSLTpT As System.Windows.Forms.ToolStripLabel
+    Friend WithEvents ToolStripSeparator13 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents TSLNa As System.Windows.Forms.ToolStripLabel
+    Friend WithEvents TSLNaV As System.Windows.Forms.ToolStripLabel
+    Friend WithEvents ToolStripSeparator15 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents ValuesBackgroundWorker As System.ComponentModel.BackgroundWorker
+    Friend WithEvents TSButtonStop As System.Windows.Forms.ToolStripButton
+    Friend WithEvents TSLTpD As System.Windows.Forms.ToolStripLabel
+    Friend WithEvents TSStartButton As System.Windows.Forms.ToolStripButton
+    Friend WithEvents TSStopButton As System.Windows.Forms.ToolStripButton
+    Friend WithEvents ToolStripSeparator1 As System.Windows.Forms.ToolStripSeparator
+End Class
