@@ -152,7 +152,7 @@ Partial Public Class TORRATIA2ArchiveForm
         End Select
     End Sub
 
-    Private Sub SetValue(ByRef Obj, ByVal Value As String)
+    Private Sub SetValue(ByRef Obj As Object, ByVal Value As String)
         ' Values up to 10 characters get a fixed 70x24 label, so the toolbar keeps a steady
         ' layout. Longer values size to fit.
         If Value.Length > 10 Then
@@ -264,7 +264,7 @@ Partial Public Class TORRATIA2ArchiveForm
     ''' Dispatches on the runtime type of V, so the caller must pass an initialised Int32, Double,
     ''' Date or TimeSpan.
     ''' </summary>
-    Private Function Parse(ByVal S As String, ByRef V) As Boolean
+    Private Function Parse(ByVal S As String, ByRef V As Object) As Boolean
         Dim R As Boolean = False
         If V.GetType().Name = "Int32" Then
             R = Int32.TryParse(S, V)
