@@ -28,6 +28,9 @@ Friend Module Driver
         Using Done As New ManualResetEventSlim
             Work.Add(Sub()
                          Dim F As OBNOZO.TORRATIA2ArchiveForm = Nothing
+                         ' Ticks in the modal loops of message boxes shown by a click, too.
+                         Dim Watcher As New System.Windows.Forms.Timer() With {.Interval = 50, .Enabled = True}
+                         AddHandler Watcher.Tick, Sub() CloseMessageBoxes()
                          Try
                              Messages.Clear()
                              F = New OBNOZO.TORRATIA2ArchiveForm()
@@ -38,6 +41,7 @@ Friend Module Driver
                              Failure = ExceptionDispatchInfo.Capture(ex)
                          Finally
                              If F IsNot Nothing Then F.Close() : F.Dispose()
+                             Watcher.Dispose()
                              Done.Set()
                          End Try
                      End Sub)
@@ -91,6 +95,11 @@ Friend Module Driver
     Public Function Cells(F As OBNOZO.TORRATIA2ArchiveForm, Row As Integer) As String()
         Return F.DataGridView.Rows(Row).Cells.Cast(Of DataGridViewCell)().Take(11).Select(Function(C) Convert.ToString(C.FormattedValue)).ToArray()
     End Function
+
+    ''' <summary>Raises a protected On... event method of a control, as a mouse would.</summary>
+    Public Sub Raise(Target As Object, Method As String, Args As EventArgs)
+        Target.GetType().GetMethod(Method, BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public, Nothing, {Args.GetType()}, Nothing).Invoke(Target, {Args})
+    End Sub
 
     Public Function LogLines(Name As String) As String()
         Dim Path = IO.Path.Combine(Logs, Name)

@@ -15,4 +15,47 @@ Public Class WindowTests
                      Assert.Equal("42", F.TSStopTextBox.Text)
                  End Sub)
     End Sub
+
+    <Fact>
+    Public Sub ClosingSavesSettingsThatTheNextOpenShows()
+        WithForm(Sub(F)
+                     F.TSStopTextBox.Text = "77"
+                     F.TSParityComboBox.Text = "Четная"
+                     F.TSBCVPanel.Checked = False
+                 End Sub)
+        Assert.Equal("77", GetSetting("TORRATIA-2-ARCHIVE", "Archive", "Stop"))
+        WithForm(Sub(F)
+                     Assert.Equal("77", F.TSStopTextBox.Text)
+                     Assert.Equal("Четная", F.TSParityComboBox.Text)
+                     Assert.False(F.ToolStripCurrentValues.Visible)
+                     F.TSBCVPanel.Checked = True
+                     F.TSParityComboBox.Text = "Нет"
+                 End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub PanelButtonHidesAndShowsCurrentValues()
+        WithForm(Sub(F)
+                     F.TSBCVPanel.Checked = True
+                     F.TSBCVPanel.PerformClick()
+                     Assert.False(F.ToolStripCurrentValues.Visible)
+                     F.TSBCVPanel.PerformClick()
+                     Assert.True(F.ToolStripCurrentValues.Visible)
+                 End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub ModeShowsItsControlsAndStepUnitSetsPickerFormat()
+        WithForm(Sub(F)
+                     F.TSModeComboBox.Text = "По времени"
+                     Assert.True(Field(Of ToolStripControlHost)(F, "TSStartTime").Available)
+                     Assert.False(F.TSStartTextBox.Available)
+                     Assert.Equal("Запрошенное время", F.RQDataColumn.HeaderText)
+                     F.TSTimeStepComboBox.Text = "дни"
+                     Assert.Equal("dd", Field(Of DateTimePicker)(F, "DTPStepTime").CustomFormat)
+                     F.TSModeComboBox.Text = "По индексу"
+                     Assert.True(F.TSStartTextBox.Available)
+                     Assert.Equal("Запрошенный индекс", F.RQDataColumn.HeaderText)
+                 End Sub)
+    End Sub
 End Class
