@@ -115,7 +115,7 @@ Partial Public Class TORRATIA2ArchiveForm
                 Return True
             End With
         Catch ex As Exception
-            MessageBox.Show("Ошибка при открытии порта: " & ex.Message, "Ошибка!!!", MessageBoxButtons.OK, MessageBoxIcon.Error)
+            Invoke(Sub() MessageBox.Show("Ошибка при открытии порта: " & ex.Message, "Ошибка!!!", MessageBoxButtons.OK, MessageBoxIcon.Error))
             Return False
         End Try
     End Function

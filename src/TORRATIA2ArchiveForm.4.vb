@@ -124,15 +124,15 @@ Partial Public Class TORRATIA2ArchiveForm
                     If ExecuteModemCommand("ATZ" & Chr(13), ModemAnswer, 1, {"OK"}, 15, 30) Then 'выполоняется сброс модема в начальное состояние
                         If ExecuteModemCommand("ATDT" & e.Argument(1) & Chr(13), ModemAnswer, 20, {"CONNECT"}, 30, 100) Then 'выполняется соединение
                             ModemConnected = True
-                            MessageBox.Show("Модемное соединение установлено.", "Статус модемного подключения", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+                            Invoke(Sub() MessageBox.Show("Модемное соединение установлено.", "Статус модемного подключения", MessageBoxButtons.OK, MessageBoxIcon.Exclamation))
                         ElseIf ModemAnswer.Contains("CARRIER") Then
-                            MessageBox.Show("Соединение не установлено.", "Статус модемного подключения", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                            Invoke(Sub() MessageBox.Show("Соединение не установлено.", "Статус модемного подключения", MessageBoxButtons.OK, MessageBoxIcon.Error))
                         End If
                     Else
-                        MessageBox.Show("Нет ответа от модема.", "Статус модемного подключения", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                        Invoke(Sub() MessageBox.Show("Нет ответа от модема.", "Статус модемного подключения", MessageBoxButtons.OK, MessageBoxIcon.Error))
                     End If
                 Else
-                    MessageBox.Show("Нет ответа от модема.", "Статус модемного подключения", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                    Invoke(Sub() MessageBox.Show("Нет ответа от модема.", "Статус модемного подключения", MessageBoxButtons.OK, MessageBoxIcon.Error))
                 End If
 
             Case 5 'попытка разрыва модемного соединения
@@ -140,10 +140,10 @@ Partial Public Class TORRATIA2ArchiveForm
                 If ExecuteModemCommand("+++", ModemAnswer, 5, {"OK"}, 0, 20) = True Then
                     ExecuteModemCommand("", ModemAnswer, 5, {}, 20, 50)
                     If ExecuteModemCommand("ATH0" & Chr(13), ModemAnswer, 5, {"OK"}, 50, 100) Then
-                        MessageBox.Show("Соединение успешно разорвано.", "Статус модемного подключения", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                        Invoke(Sub() MessageBox.Show("Соединение успешно разорвано.", "Статус модемного подключения", MessageBoxButtons.OK, MessageBoxIcon.Information))
                     End If
                 Else
-                    MessageBox.Show("Получен неверный ответ модема.", "Статус модемного подключения", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                    Invoke(Sub() MessageBox.Show("Получен неверный ответ модема.", "Статус модемного подключения", MessageBoxButtons.OK, MessageBoxIcon.Error))
                 End If
                 ' Cleared even when the hang-up gets no "OK", so the modem controls are enabled
                 ' again.
@@ -358,7 +358,7 @@ Partial Public Class TORRATIA2ArchiveForm
         TSPortComboBox.Text = PortName
     End Sub
 
-    Private Sub TSDeviceComboBox_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles TSDeviceComboBox.Click
+    Private Sub TSDeviceComboBox_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles TSDeviceComboBox.Click, TSDeviceComboBox.DropDown
         On Error Resume Next
         TSDeviceComboBox.Items.Clear()
         TSDeviceComboBox.Items.AddRange(GetPrivateProfileSections(IniPath))

@@ -56,34 +56,34 @@ Public Class CurrentValuesTests
                  End Sub)
     End Sub
 
+    ''' <summary>Dials the modem stand-in with a fresh meter log.</summary>
+    Private Shared Sub Dial(F As OBNOZO.TORRATIA2ArchiveForm, Number As String)
+        Connect(F, "DCON")
+        IO.File.Delete(IO.Path.Combine(Logs, "meter.log"))
+        F.TSTextBoxPhoneNumber.Text = Number
+        RunJob(F, Sub() F.TSButtonModemConnect.PerformClick())
+    End Sub
+
     <Fact>
     Public Sub ModemDialsHangsUpAndReportsNoCarrier()
         WithForm(Sub(F)
-                     Connect(F, "DCON")
-                     IO.File.Delete(IO.Path.Combine(Logs, "meter.log"))
-                     F.TSTextBoxPhoneNumber.Text = "5551234"
-                     RunJob(F, Sub() F.TSButtonModemConnect.PerformClick())
+                     Dial(F, "5551234")
                      Assert.Contains("Модемное соединение установлено.", Messages)
                      Assert.False(F.TSPortComboBox.Enabled)
                      Assert.False(F.TSButtonModemConnect.Enabled)
                      RunJob(F, Sub() F.TSButtonModemDisconnect.PerformClick())
                      Assert.Contains("Соединение успешно разорвано.", Messages)
                      Assert.True(F.TSPortComboBox.Enabled)
-                     F.TSTextBoxPhoneNumber.Text = ""
-                     RunJob(F, Sub() F.TSButtonModemConnect.PerformClick())
+                     Assert.Equal({"AT[13]", "ATZ[13]", "ATDT5551234[13]", "+++", "ATH0[13]"}, LogLines("meter.log"))
+                     Dial(F, "")
                      Assert.Contains("Соединение не установлено.", Messages)
                  End Sub)
-        Assert.Equal({"AT[13]", "ATZ[13]", "ATDT5551234[13]", "+++", "ATH0[13]", "AT[13]", "ATZ[13]", "ATDT[13]"}, LogLines("meter.log"))
+        Assert.Equal({"AT[13]", "ATZ[13]", "ATDT[13]"}, LogLines("meter.log"))
     End Sub
 
     <Fact>
     Public Sub ClosingWhileConnectedHangsUpFirst()
-        WithForm(Sub(F)
-                     Connect(F, "DCON")
-                     IO.File.Delete(IO.Path.Combine(Logs, "meter.log"))
-                     F.TSTextBoxPhoneNumber.Text = "5551234"
-                     RunJob(F, Sub() F.TSButtonModemConnect.PerformClick())
-                 End Sub)
+        WithForm(Sub(F) Dial(F, "5551234"))
         Assert.Equal({"+++", "ATH0[13]"}, LogLines("meter.log").Skip(3))
     End Sub
 

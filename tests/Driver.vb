@@ -106,16 +106,14 @@ Friend Module Driver
         Return If(IO.File.Exists(Path), IO.File.ReadAllLines(Path), New String() {})
     End Function
 
-    ''' <summary>Closes every open window but the program's own, keeping the text it showed.</summary>
+    ''' <summary>Closes every open window but the program's own, keeping the text of those shown.</summary>
     Public Sub CloseMessageBoxes()
         For Each Open As Form In Application.OpenForms.Cast(Of Form)().ToArray()
             If TypeOf Open Is OBNOZO.TORRATIA2ArchiveForm Then Continue For
             Dim Text = Open.GetType().GetFields(BindingFlags.Instance Or BindingFlags.NonPublic) _
                 .Where(Function(Fi) Fi.FieldType Is GetType(String) AndAlso Fi.Name.Contains("text")) _
                 .Select(Function(Fi) CStr(Fi.GetValue(Open))).FirstOrDefault()
-            SyncLock Messages
-                Messages.Add(If(Text, Open.Text))
-            End SyncLock
+            If Open.Visible AndAlso Not Open.InvokeRequired Then Messages.Add(If(Text, Open.Text))
             Open.Close()
         Next
     End Sub

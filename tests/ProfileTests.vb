@@ -17,7 +17,7 @@ Public Class ProfileTests
         WithForm(Sub(F)
                      Save(F, "Узел учёта 1", "5551234", "3", "MODBUS", "По времени", "50")
                      Save(F, "Узел учёта 2", "5559876", "4", "DCON", "По индексу", "60")
-                     Raise(F.TSDeviceComboBox, "OnClick", EventArgs.Empty)
+                     Raise(F.TSDeviceComboBox, "OnDropDown", EventArgs.Empty)
                      Assert.Equal({"Узел учёта 1", "Узел учёта 2"}, F.TSDeviceComboBox.Items.Cast(Of String)())
                      F.TSDeviceComboBox.SelectedIndex = 0
                      Assert.Equal({"5551234", "3", "MODBUS", "По времени", "50"}, {F.TSTextBoxPhoneNumber.Text, F.TSAddressComboBox.Text, F.TSProtocolComboBox.Text, F.TSModeComboBox.Text, F.TSStopTextBox.Text})
@@ -25,7 +25,7 @@ Public Class ProfileTests
                      Assert.Equal({"5559876", "4", "DCON", "По индексу", "60"}, {F.TSTextBoxPhoneNumber.Text, F.TSAddressComboBox.Text, F.TSProtocolComboBox.Text, F.TSModeComboBox.Text, F.TSStopTextBox.Text})
                      F.TSDeviceComboBox.SelectedIndex = 0
                      F.TSDeleteDeviceButton.PerformClick()
-                     Raise(F.TSDeviceComboBox, "OnClick", EventArgs.Empty)
+                     Raise(F.TSDeviceComboBox, "OnDropDown", EventArgs.Empty)
                      Assert.Equal({"Узел учёта 2"}, F.TSDeviceComboBox.Items.Cast(Of String)())
                      F.TSDeviceComboBox.Text = ""
                      F.TSAddDeviceButton.PerformClick()
