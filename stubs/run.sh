@@ -2,7 +2,7 @@
 # Starts the stand-ins named in the README (a display if there is none, the serial line with the
 # meter and modem on its far end), runs the command given with them in reach, then stops them.
 # Logs: $STUBS_LOG/meter.log (every frame the meter takes), $STUBS_LOG/opened.log (what
-# notepad.exe was asked to open).
+# notepad.exe and the browser were asked to open).
 set -e
 here=$(cd "$(dirname "$0")" && pwd)
 gcc -shared -fPIC -O2 -o "$here/serialpty.so" "$here/serialpty.c" -ldl

@@ -58,4 +58,14 @@ Public Class WindowTests
                      Assert.Equal("Запрошенный индекс", F.RQDataColumn.HeaderText)
                  End Sub)
     End Sub
+
+    <Fact>
+    Public Sub LogoClickOpensTheMakersAddressAndTheFormStaysOpen()
+        IO.File.Delete(IO.Path.Combine(Logs, "opened.log"))
+        WithForm(Sub(F)
+                     F.TSLinkLogoLabel.PerformClick()
+                     Pump(Function() LogLines("opened.log").Contains("http://www.vendor.example"), 10)
+                     Assert.True(F.Visible)
+                 End Sub)
+    End Sub
 End Class
