@@ -59,7 +59,7 @@ Public Class CurrentValuesTests
     ''' <summary>Dials the modem stand-in with a fresh meter log.</summary>
     Private Shared Sub Dial(F As OBNOZO.TORRATIA2ArchiveForm, Number As String)
         Connect(F, "DCON")
-        IO.File.Delete(IO.Path.Combine(Logs, "meter.log"))
+        ClearLog("meter.log")
         F.TSTextBoxPhoneNumber.Text = Number
         RunJob(F, Sub() F.TSButtonModemConnect.PerformClick())
     End Sub
@@ -91,7 +91,7 @@ Public Class CurrentValuesTests
     Public Sub SpeedChangeTellsTheMeterAndTimeoutsFollowPortAndSpeed()
         WithForm(Sub(F)
                      Connect(F, "DCON")
-                     IO.File.Delete(IO.Path.Combine(Logs, "meter.log"))
+                     ClearLog("meter.log")
                      Dim Wait = Field(Of NumericUpDown)(F, "WaitTimeOutNumUpDown")
                      Wait.Value = 300
                      F.TSSpeedComboBox.Text = "19200"

@@ -101,6 +101,10 @@ Friend Module Driver
         Target.GetType().GetMethod(Method, BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public, Nothing, {Args.GetType()}, Nothing).Invoke(Target, {Args})
     End Sub
 
+    Public Sub ClearLog(Name As String)
+        IO.File.Delete(IO.Path.Combine(Logs, Name))
+    End Sub
+
     Public Function LogLines(Name As String) As String()
         Dim Path = IO.Path.Combine(Logs, Name)
         Return If(IO.File.Exists(Path), IO.File.ReadAllLines(Path), New String() {})

@@ -60,5 +60,4 @@ Public Class GridTests
                      Assert.Equal({"Индекс записи;Накопленный прямой объем, м3", "1;1.250000", "3;3.750000"}, IO.File.ReadAllLines(Path, Text.Encoding.GetEncoding(1251)))
                  End Sub)
     End Sub
-
 End Class

@@ -37,6 +37,7 @@ Public Class ProfileTests
 
     <Fact>
     Public Sub ConfigButtonOpensTheProfilesFileInTheEditor()
+        ClearLog("opened.log")
         WithForm(Sub(F)
                      F.TSCfgButton.PerformClick()
                      Pump(Function() LogLines("opened.log").Any(Function(L) L.StartsWith("notepad.exe ") AndAlso L.EndsWith("TORRATIA-2-ARCHIVE.ini")), 10)

@@ -61,7 +61,7 @@ Public Class WindowTests
 
     <Fact>
     Public Sub LogoClickOpensTheMakersAddressAndTheFormStaysOpen()
-        IO.File.Delete(IO.Path.Combine(Logs, "opened.log"))
+        ClearLog("opened.log")
         WithForm(Sub(F)
                      F.TSLinkLogoLabel.PerformClick()
                      Pump(Function() LogLines("opened.log").Contains("http://www.vendor.example"), 10)

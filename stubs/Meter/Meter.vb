@@ -4,7 +4,7 @@
 ' answers the DCON, Modbus RTU and Hayes AT frames of ../shared/PROTOCOL.md from an archive that
 ' it computes: a record an hour from 01.01.2026 00:00:00, volumes that grow by 1.25 and 0.125 m³
 ' a record, and an uptime that loses half an hour in every tenth record (a power cut).
-' The archive holds 100 records. Options: --address N (default 1), --log FILE (a line for every
+' The archive holds 100 records; the meter answers address 1. Option: --log FILE (a line for every
 ' frame it takes).
 Imports System.Collections.Concurrent
 Imports System.Collections.Generic
@@ -14,7 +14,7 @@ Imports System.Text
 Imports System.Threading
 
 Module Meter
-    Private Address As Integer = 1
+    Private ReadOnly Address As Integer = 1
     Private ReadOnly Records As Integer = 100
     Private Speed As String = "9600"
     Private LogFile As String = Nothing
@@ -24,7 +24,6 @@ Module Meter
 
     Sub Main(Args() As String)
         For i = 0 To Args.Length - 2
-            If Args(i) = "--address" Then Address = CInt(Args(i + 1))
             If Args(i) = "--log" Then LogFile = Args(i + 1)
         Next
         Dim Output As Stream = Console.OpenStandardOutput()
