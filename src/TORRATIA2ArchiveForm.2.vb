@@ -17,7 +17,9 @@ Partial Public Class TORRATIA2ArchiveForm
         Dim I As Integer = _
         GetPrivateProfileSectionNames(bytes, bytes.Length, sIniFile)
         ' The returned count includes the null after the last name but not the final one. I - 1
-        ' drops that separator, so Split yields no trailing empty entry.
+        ' drops that separator, so Split yields no trailing empty entry. No file or no sections
+        ' returns 0 and gives no names.
+        If I = 0 Then Return New String() {}
         Return System.Text.Encoding.Default.GetString(bytes, 0, _
             I - 1).Split(New Char() {ControlChars.NullChar})
     End Function
@@ -156,9 +158,8 @@ Partial Public Class TORRATIA2ArchiveForm
                 BytesReceived = SerialPort.BytesToRead
             Loop Until Date.Now.Ticks >= TimeOut Or BytesReceived >= BytesToRecieve
         End If
-        ' This array is one element longer than the bytes read. It is trimmed only when that
-        ' exceeds BytesToRecieve: 9 bytes read with a limit of 9 gives 10 elements, cut back to 9.
-        ReDim Answer(BytesReceived)
+        ' The array holds the bytes read. It is trimmed only when they exceed BytesToRecieve.
+        ReDim Answer(BytesReceived - 1)
         SerialPort.Read(Answer, 0, BytesReceived)
         If Answer.Length > BytesToRecieve Then
             ReDim Preserve Answer(BytesToRecieve - 1)
@@ -169,10 +170,9 @@ Partial Public Class TORRATIA2ArchiveForm
     Private Function sRequestTORRATIA(ByVal CMD() As Byte, Optional ByVal msWaitTimeOut As Integer = 500000, Optional ByVal msReceiveTimeOut As Integer = 500000) As String
         sRequestTORRATIA = ""
         Dim Data() As Byte = RequestTORRATIA(CMD, msWaitTimeOut, msReceiveTimeOut)
-        ' Drops the first byte and the final element, then decodes the rest with the system ANSI
-        ' code page.
+        ' Drops the first byte, then decodes the rest with the system ANSI code page.
         If Data.Length > 1 Then
-            Return System.Text.Encoding.Default.GetString(Data, 1, Data.Length - 2)
+            Return System.Text.Encoding.Default.GetString(Data, 1, Data.Length - 1)
         End If
     End Function
 

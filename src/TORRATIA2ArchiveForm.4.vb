@@ -277,10 +277,12 @@ Partial Public Class TORRATIA2ArchiveForm
         End If
         If V.GetType().Name = "TimeSpan" Then
             ' Needs exactly "h:m:s". Hours may exceed 23, so "30:15:00" becomes 1 day 6 h 15 min.
-            ' A non-numeric part throws in CInt.
+            ' A non-numeric part throws in CInt. A leading minus, as Sub_sT and Sub_sUT print it,
+            ' negates the whole value, so "-0:30:00" is minus 30 min.
             Dim Array() As String = S.Split(":"c)
             If Array.Length = 3 Then
-                V = New TimeSpan(CInt(Array(0)), CInt(Array(1)), CInt(Array(2)))
+                V = New TimeSpan(CInt(Array(0).TrimStart("-"c)), CInt(Array(1)), CInt(Array(2)))
+                If S.StartsWith("-") Then V = V.Negate()
                 R = True
             Else
                 V = TimeSpan.MaxValue
@@ -300,9 +302,9 @@ Partial Public Class TORRATIA2ArchiveForm
             If T3 >= TimeSpan.Zero Then
                 Return $"{CInt(Math.Truncate(T3.TotalHours))}:{T3.Minutes:D2}:{T3.Seconds:D2}"
             Else
-                ' Truncated hours keep the sign, and the minutes and seconds are negated to print
-                ' without it. For example, minus 1 h 30 min gives "-1:30:00".
-                Return $"{CInt(Math.Truncate(T3.TotalHours))}:{-T3.Minutes:D2}:{-T3.Seconds:D2}"
+                ' The sign is printed once, before the hours, and the parts are negated to print
+                ' without it. For example, minus 30 min gives "-0:30:00".
+                Return $"-{CInt(Math.Truncate(-T3.TotalHours))}:{-T3.Minutes:D2}:{-T3.Seconds:D2}"
             End If
         Else
             Return "-"
@@ -318,7 +320,7 @@ Partial Public Class TORRATIA2ArchiveForm
             If UT3 >= TimeSpan.Zero Then
                 Return $"{CInt(Math.Truncate(UT3.TotalHours))}:{UT3.Minutes:D2}:{UT3.Seconds:D2}"
             Else
-                Return $"{CInt(Math.Truncate(UT3.TotalHours))}:{-UT3.Minutes:D2}:{-UT3.Seconds:D2}"
+                Return $"-{CInt(Math.Truncate(-UT3.TotalHours))}:{-UT3.Minutes:D2}:{-UT3.Seconds:D2}"
             End If
         Else
             Return "-"

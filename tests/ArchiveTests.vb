@@ -97,10 +97,15 @@ Public Class ArchiveTests
     <Fact>
     Public Sub ClearButtonKeepsOrClearsRowsBeforeARead()
         WithForm(Sub(F)
-                     ReadByIndex(F, "DCON", "1", "2")
+                     ReadByIndex(F, "DCON", "10", "11")
                      F.TSClearBeforeReadButton.Checked = False
+                     F.TSStartTextBox.Text = "9"
+                     F.TSStopTextBox.Text = "10"
                      RunJob(F, Sub() F.TSStartButton.PerformClick())
                      Assert.Equal(4, F.DataGridView.Rows.Count)
+                     ' Record 9 after record 11: time 2 h back, uptime 1 h 30 min back, so the time
+                     ' without power is half an hour back; under an hour the sign stays.
+                     Assert.Equal({"-2:00:00", "-1:30:00", "-0:30:00"}, {Cells(F, 2)(6), Cells(F, 2)(9), Cells(F, 2)(10)})
                      F.TSClearBeforeReadButton.Checked = True
                      RunJob(F, Sub() F.TSStartButton.PerformClick())
                      Assert.Equal(2, F.DataGridView.Rows.Count)
