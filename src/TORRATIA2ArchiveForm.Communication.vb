@@ -69,7 +69,7 @@ Partial Public Class TORRATIA2ArchiveForm
 
         For i = 0 To intLen
             CRC = CRC Xor Data(i)
-            For j = 0 To CByte(7)
+            For j = 0 To 7
                 LastBit = CByte(CRC And &H1)
                 CRC = CRC >> 1
                 If LastBit <> 0 Then
@@ -88,8 +88,8 @@ Partial Public Class TORRATIA2ArchiveForm
     Private Sub Concat(ByRef A() As Byte, ByRef B() As Byte)
         On Error Resume Next
         Dim L As Integer
-        L = CInt(A.Length)
-        Array.Resize(A, CInt(A.Length + B.Length))
+        L = A.Length
+        Array.Resize(A, A.Length + B.Length)
         B.CopyTo(A, L)
     End Sub
 
@@ -180,14 +180,13 @@ Partial Public Class TORRATIA2ArchiveForm
         On Error Resume Next
         Dim InBuffer() As Byte
         ' The frame is address, 240, the command number, then the value as ASCII bytes.
-        Dim Buffer() As Byte = {CType(Address, Byte), CType(240, Byte), CByte(Int(Command))}
-        Dim Answer() As Byte
+        Dim Buffer() As Byte = {CByte(Address), 240, CByte(Int(Command))}
         InBuffer = System.Text.Encoding.ASCII.GetBytes(Value)
         Concat(Buffer, InBuffer)
 
         ' With zero timeouts the call returns almost at once after sending, and the reply is not
         ' used. The sleep spaces out the next request.
-        Answer = RequestTORRATIA(Buffer, 0, 0)
+        RequestTORRATIA(Buffer, 0, 0)
         Thread.Sleep(1000)
     End Sub
 
@@ -209,23 +208,18 @@ Partial Public Class TORRATIA2ArchiveForm
     End Function
 
     Private Function ModBusRequest(ByVal Address As Byte, ByVal FunctionCode As Byte, ByVal Register As UInt16, ByVal RegCount As UInt16) As Byte()
-        Dim _Register As UInt16 = Register
-        Dim _RegCount As UInt16 = RegCount
-        Dim RegisterBytes(1) As Byte
-        Dim RegCountBytes(1) As Byte
-        RegisterBytes = BitConverter.GetBytes(_Register)
-        RegCountBytes = BitConverter.GetBytes(_RegCount)
+        Dim RegisterBytes() As Byte = BitConverter.GetBytes(Register)
+        Dim RegCountBytes() As Byte = BitConverter.GetBytes(RegCount)
         ' Register and count go high byte first, as Modbus requires.
         Dim Query() As Byte = {Address, FunctionCode, RegisterBytes(1), RegisterBytes(0), RegCountBytes(1), RegCountBytes(0)}
         Dim CRC(1) As Byte
         Dim Answer() As Byte
         Dim CRCBytes() As Byte = CRC16(Query, False)
         Concat(Query, CRCBytes)
-        ReDim Answer(-1)
         Dim Count As Integer = 1
         Do
             Dim MaxBytes As Byte = 25
-            If FunctionCode = CByte(3) Then MaxBytes = 9
+            If FunctionCode = 3 Then MaxBytes = 9
             Answer = RequestTORRATIA(Query, WaitTimeout, ReceiveTimeout, MaxBytes)
             If Answer.Length > 2 Then
                 If Answer(0) = Address AndAlso Answer(1) = FunctionCode Then
