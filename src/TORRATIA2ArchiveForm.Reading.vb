@@ -13,10 +13,7 @@ Partial Public Class TORRATIA2ArchiveForm
             Dim Val As UInt32 = BitConverter.ToUInt32(Reply, 2)
             ' The base date is UTC and no local conversion is made, so dates and times are shown
             ' in UTC.
-            Dim Tmp As Date = Date1970.AddSeconds(Val)
-            ' UInt32 times TicksPerSecond is computed as Long and fits: 4294967295 * 10000000 is
-            ' about 4.3e16.
-            Dim ValTime As New TimeSpan(Val * TimeSpan.TicksPerSecond)
+            Dim ValDate As Date = Date1970.AddSeconds(Val)
             Select Case FunctionCode
                 Case 55, 78, 97
                     Return {Val.ToString("0")}
@@ -28,13 +25,13 @@ Partial Public Class TORRATIA2ArchiveForm
                     If Val = 0 Then
                         Return {"-"}
                     Else
-                        Return {Tmp.ToString("dd.MM.yyyy")}
+                        Return {ValDate.ToString("dd.MM.yyyy")}
                     End If
                 Case 69
                     If Val = 0 Then
                         Return {"-"}
                     Else
-                        Return {Tmp.ToString("HH:mm:ss")}
+                        Return {ValDate.ToString("HH:mm:ss")}
                     End If
                 Case 96, 118
                     Dim Result(-1) As String
@@ -43,14 +40,16 @@ Partial Public Class TORRATIA2ArchiveForm
                         ' and 18. They are therefore read in the opposite order to how they
                         ' arrive.
                         Dim Index As UInt32 = BitConverter.ToUInt32(Reply, 2)
+                        ' UInt32 times TicksPerSecond is computed as Long and fits:
+                        ' 4294967295 * 10000000 is about 4.3e16.
                         Dim Time As New TimeSpan(Index * TimeSpan.TicksPerSecond)
                         Dim PS As Single = BitConverter.ToSingle(Reply, 6)
                         Dim ET As Single = BitConverter.ToSingle(Reply, 10)
-                        Dim RealTime As Date = New Date(1970, 1, 1, 0, 0, 0, DateTimeKind.Utc).AddSeconds(BitConverter.ToUInt32(Reply, 14))
+                        Dim RealTime As Date = Date1970.AddSeconds(BitConverter.ToUInt32(Reply, 14))
                         Dim NV As UInt32 = BitConverter.ToUInt32(Reply, 18)
-                        ' An index of 4294967295 (UInt32.MaxValue) yields an empty result. The
-                        ' caller then keeps "--" in every column.
-                        If Index <> 4294967295 Then
+                        ' An index of UInt32.MaxValue yields an empty result. The caller then
+                        ' keeps "--" in every column.
+                        If Index <> UInt32.MaxValue Then
                             ' Hours are not wrapped at 24. For example, an index of 97509 seconds
                             ' is shown as 27:05:09.
                             Result = {NV.ToString, RealTime.ToString("HH:mm:ss dd.MM.yyyy"), ET.ToString("0.000000"), PS.ToString("0.000000"), $"{CInt(Math.Truncate(Time.TotalHours))}:{Time.Minutes:D2}:{Time.Seconds:D2}"}
@@ -197,25 +196,25 @@ Partial Public Class TORRATIA2ArchiveForm
             SaveSetting("TORRATIA-2-ARCHIVE", "Size", "Width", CStr(Me.Width))
         End If
         'Сохраняем настройки порта, скорости и адреса
-        SaveSetting("TORRATIA-2-ARCHIVE", "Settings", "ComPort", CStr(TSPortComboBox.Text))
-        SaveSetting("TORRATIA-2-ARCHIVE", "Settings", "Speed", CStr(TSSpeedComboBox.Text))
-        SaveSetting("TORRATIA-2-ARCHIVE", "Settings", "Addr", CStr(TSAddressComboBox.Text))
-        SaveSetting("TORRATIA-2-ARCHIVE", "Settings", "Parity", CStr(TSParityComboBox.Text))
+        SaveSetting("TORRATIA-2-ARCHIVE", "Settings", "ComPort", TSPortComboBox.Text)
+        SaveSetting("TORRATIA-2-ARCHIVE", "Settings", "Speed", TSSpeedComboBox.Text)
+        SaveSetting("TORRATIA-2-ARCHIVE", "Settings", "Addr", TSAddressComboBox.Text)
+        SaveSetting("TORRATIA-2-ARCHIVE", "Settings", "Parity", TSParityComboBox.Text)
         SaveSetting("TORRATIA-2-ARCHIVE", "Settings", "WaitTimeout", CStr(WaitTimeOutNumUpDown.Value))
         SaveSetting("TORRATIA-2-ARCHIVE", "Settings", "ReceiveTimeout", CStr(ReceiveTimeOutNumUpDown.Value))
-        SaveSetting("TORRATIA-2-ARCHIVE", "Archive", "Start", CStr(TSStartTextBox.Text))
-        SaveSetting("TORRATIA-2-ARCHIVE", "Archive", "Stop", CStr(TSStopTextBox.Text))
-        SaveSetting("TORRATIA-2-ARCHIVE", "Archive", "Step", CStr(TSStepComboBox.Text))
-        SaveSetting("TORRATIA-2-ARCHIVE", "Archive", "Mode", CStr(TSModeComboBox.Text))
+        SaveSetting("TORRATIA-2-ARCHIVE", "Archive", "Start", TSStartTextBox.Text)
+        SaveSetting("TORRATIA-2-ARCHIVE", "Archive", "Stop", TSStopTextBox.Text)
+        SaveSetting("TORRATIA-2-ARCHIVE", "Archive", "Step", TSStepComboBox.Text)
+        SaveSetting("TORRATIA-2-ARCHIVE", "Archive", "Mode", TSModeComboBox.Text)
         SaveSetting("TORRATIA-2-ARCHIVE", "Archive", "StartTime", CStr(DTPStartTime.Value))
         SaveSetting("TORRATIA-2-ARCHIVE", "Archive", "StopTime", CStr(DTPStopTime.Value))
         SaveSetting("TORRATIA-2-ARCHIVE", "Archive", "StepTime", CStr(DTPStepTime.Value))
-        SaveSetting("TORRATIA-2-ARCHIVE", "Archive", "Protocol", CStr(TSProtocolComboBox.Text))
+        SaveSetting("TORRATIA-2-ARCHIVE", "Archive", "Protocol", TSProtocolComboBox.Text)
         SaveSetting("TORRATIA-2-ARCHIVE", "CurrentValues", "Visible", CStr(TSBCVPanel.Checked))
         SaveSetting("TORRATIA-2-ARCHIVE", "CurrentValues", "ClearBeforeRead", CStr(TSClearBeforeReadButton.Checked))
         For Each Column As DataGridViewColumn In DataGridView.Columns
             ' The header color is the stored per-column flag: True is saved only for RoyalBlue.
-            SaveSetting("TORRATIA-2-ARCHIVE", "Settings", "CS" & Column.Index.ToString, CStr(IIf(Column.HeaderCell.Style.ForeColor = Color.RoyalBlue, True, False)))
+            SaveSetting("TORRATIA-2-ARCHIVE", "Settings", "CS" & Column.Index.ToString, CStr(Column.HeaderCell.Style.ForeColor = Color.RoyalBlue))
         Next
     End Sub
 
@@ -243,7 +242,7 @@ Partial Public Class TORRATIA2ArchiveForm
                 End If
                 If TSModeComboBox.Text = "По времени" Then
                     ProgressBar.Minimum = 0
-                    Dim Start, Stop1, StepTime As Date : Dim StepTimeSpan As TimeSpan = TimeSpan.Zero
+                    Dim Start, Stop1 As Date : Dim StepTimeSpan As TimeSpan = TimeSpan.Zero
                     Start = DTPStartTime.Value : Stop1 = DTPStopTime.Value
                     If TSTimeStepComboBox.SelectedIndex = 0 Then StepTimeSpan = DTPStepTime.Value.TimeOfDay
                     If TSTimeStepComboBox.SelectedIndex = 1 Then StepTimeSpan = New TimeSpan(DTPStepTime.Value.Day, 0, 0, 0)
