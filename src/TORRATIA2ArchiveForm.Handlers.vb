@@ -252,8 +252,7 @@ Partial Public Class TORRATIA2ArchiveForm
     End Sub
 
     Private Sub TSButtonCurrentValues_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TSButtonCurrentValues.Click
-        ' This reads as (IsBusy = True) = False, so the body runs only when the worker is idle.
-        If BackgroundWorker.IsBusy = True = False Then
+        If BackgroundWorker.IsBusy = False Then
             Dim Address As Integer = 0
             ' Address 0 equals Nothing for Integer, so address 0 is rejected along with unparsable
             ' text.
@@ -344,10 +343,10 @@ Partial Public Class TORRATIA2ArchiveForm
             ' happens only once Started is set and the speed really changed; the local port is
             ' switched afterwards.
             If Started And TSSpeedComboBox.Text <> SPEED Then
-                Dim NewIndex As Byte = TSSpeedComboBox.Items.IndexOf(SPEED) '@ 2008.06.06 Запоминаем старую скорость прибора
+                Dim OldIndex As Byte = TSSpeedComboBox.Items.IndexOf(SPEED) '@ 2008.06.06 Запоминаем старую скорость прибора
                 Dim SpeedOffset As Byte = TSSpeedComboBox.SelectedIndex  '@ 2008.06.06 Запоминаем Смещение в списке
-                Dim X As Byte = NewIndex + SpeedOffset
-                Dim Params As String = NewIndex.ToString & " " & SpeedOffset.ToString & " " & X.ToString
+                Dim IndexSum As Byte = OldIndex + SpeedOffset
+                Dim Params As String = OldIndex.ToString & " " & SpeedOffset.ToString & " " & IndexSum.ToString
                 SetTORRATIAValue(255, 255, Params)
             End If
             SPEED = TSSpeedComboBox.Text

@@ -6,21 +6,18 @@ Imports System.Runtime.InteropServices
 Partial Public Class TORRATIA2ArchiveForm
     Inherits System.Windows.Forms.Form
 
-#Region "Shared arrays and variables"
-#End Region
-
 #Region "Работа с архивом"
 
     Private Sub BackgroundWorker_DoWork(ByVal sender As Object, ByVal e As System.ComponentModel.DoWorkEventArgs) Handles BackgroundWorker.DoWork
         Select Case e.Argument(0)
             Case 0 'чтение архива, с проверкой CheckSum
                 Dim DeviceAddress = e.Argument(1)
-                Dim DateParams = e.Argument(2)
-                Dim MinArcDate As Integer = DateParams(0)
-                Dim MaxArcDate As Integer = DateParams(1)
-                Dim Step1 As Integer = DateParams(2)
+                Dim IndexParams = e.Argument(2)
+                Dim MinArcIndex As Integer = IndexParams(0)
+                Dim MaxArcIndex As Integer = IndexParams(1)
+                Dim Step1 As Integer = IndexParams(2)
 
-                For I = MinArcDate To MaxArcDate Step Step1
+                For I = MinArcIndex To MaxArcIndex Step Step1
                     Dim Result As String() = Nothing
 
                     ' A read counts as complete only with 6 fields. After 11 failed attempts the
@@ -251,13 +248,10 @@ Partial Public Class TORRATIA2ArchiveForm
 
     Function Sep(ByVal InStr As String) As String
         On Error Resume Next
-        InStr = Convert.ToString(InStr)
         If InStr = Nothing Then InStr = ""
         ' Both "." and "," become Separator, so "12.5" and "12,5" parse alike. A value with group
         ' marks such as "1,234.5" gets two marks and fails.
-        Dim P1 = InStr.Replace(".", Separator)
-        Dim P2 = P1.Replace(",", Separator)
-        Return P2
+        Return InStr.Replace(".", Separator).Replace(",", Separator)
     End Function
 
     ''' <summary>
